@@ -104,7 +104,6 @@ Public Class MainFormTests
                                                                        o.SelectedLanguage = language
                                                                        o.okButton.PerformClick()
                                                                    End Sub)
-                             form.changeOption.Links(0).Enabled = True
                              GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form.changeOption, {New LinkLabelLinkClickedEventArgs(form.changeOption.Links(0))})
                          End Sub
 
