@@ -225,11 +225,14 @@ Public Class MainForm
 		Dim selectedItem As ListViewItem
 		Dim description As System.Text.StringBuilder
 		Dim connectedIcon As FileConnectedIcon
+		Dim previousPreview As System.Drawing.Image
 
 		Me.changeIconButton.Enabled = Me.iconsList.SelectedItems.Count() > 0
 		Me.RefreshHistoryButtonEnabled()
 		Me.targetExplanation.Text = String.Empty
+		previousPreview = Me.largeIconPreveiw.Image
 		Me.largeIconPreveiw.Image = Nothing
+		If previousPreview IsNot Nothing Then previousPreview.Dispose()
 
 		Try
 			If Me.iconsList.SelectedItems.Count() > 0 Then
@@ -472,7 +475,8 @@ Public Class MainForm
 					End If
 				End Using
 			End If
-		Catch
+		Catch ex As Exception
+			MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation)
 		End Try
 	End Sub
 

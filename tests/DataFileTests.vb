@@ -32,6 +32,11 @@ Public Class DataFileTests
             Assert.Equal(data.History(extension).Select(Function(i) Tuple.Create(i.FileName, i.IconIndex, i.UpdateDate)),
                          loaded.History(extension).Select(Function(i) Tuple.Create(i.FileName, i.IconIndex, i.UpdateDate)))
         Next
+
+        ' A save that fails partway through the XML leaves the previous file in place.
+        data.History("log").Add(New IconHistoryItem() With {.FileName = "c" & ChrW(1) & ".dll"})
+        Assert.Throws(Of ArgumentException)(Sub() data.Save(fileName))
+        Assert.Equal(1, DataFile.FromFile(fileName, Schema).History("log").Count)
     End Sub
 
     <Fact>

@@ -273,9 +273,10 @@ Namespace Files
             Catch
                 '例外が発生した時にはバックアップを復元する
                 Try
-                    ' Restore failures are swallowed so the original exception from the write is
-                    ' the one rethrown.
+                    ' The partly written file is deleted first, or the move fails. Restore failures
+                    ' are swallowed so the original exception from the write is the one rethrown.
                     If String.IsNullOrEmpty(backupFileName) = False Then
+                        File.Delete(fileName)
                         File.Move(backupFileName, fileName)
                     End If
                 Catch
