@@ -45,7 +45,7 @@ Namespace Files
                 reader.Skip()  'whitespace
 
                 If reader.Name = "FileDefaultIconChangerDataFile" Then    'document element の場合
-                    Dim veradderElementReader As XmlReader
+                    Dim documentElementReader As XmlReader
 
                     'XMLドキュメント バージョン情報
                     Dim fileVersion As String = reader.GetAttribute("fileVersion")
@@ -55,32 +55,32 @@ Namespace Files
 
                     ' The subtree reader stops at the root's end tag, so the loops below cannot
                     ' read past it.
-                    veradderElementReader = reader.ReadSubtree()
+                    documentElementReader = reader.ReadSubtree()
 
-                    veradderElementReader.ReadStartElement("FileDefaultIconChangerDataFile")
+                    documentElementReader.ReadStartElement("FileDefaultIconChangerDataFile")
 
-                    While veradderElementReader.EOF = False
-                        If veradderElementReader.Name = "Application" Then 'Application 要素の場合
+                    While documentElementReader.EOF = False
+                        If documentElementReader.Name = "Application" Then 'Application 要素の場合
                             ' Taken before ReadStartElement, which consumes an empty element
                             ' whole, so an end tag is read only for a non-empty one. A missing
                             ' productVersion attribute makes New Version throw.
-                            Dim isEmptyElement As Boolean = veradderElementReader.IsEmptyElement
+                            Dim isEmptyElement As Boolean = documentElementReader.IsEmptyElement
 
                             'アプリケーションバージョン情報
-                            productVersionValue = New Version(veradderElementReader.GetAttribute("productVersion"))
+                            productVersionValue = New Version(documentElementReader.GetAttribute("productVersion"))
 
-                            veradderElementReader.ReadStartElement("Application")
+                            documentElementReader.ReadStartElement("Application")
 
                             If isEmptyElement Then
                             Else
                                 'Application 要素の終了タグを読み込む
-                                veradderElementReader.ReadEndElement()
+                                documentElementReader.ReadEndElement()
                             End If
-                        ElseIf veradderElementReader.Name = "IconHistories" Then 'IconHistories 要素の場合
+                        ElseIf documentElementReader.Name = "IconHistories" Then 'IconHistories 要素の場合
                             Dim iconHistoriesElementReader As XmlReader
-                            Dim isEmptyElement As Boolean = veradderElementReader.IsEmptyElement
+                            Dim isEmptyElement As Boolean = documentElementReader.IsEmptyElement
 
-                            iconHistoriesElementReader = veradderElementReader.ReadSubtree()
+                            iconHistoriesElementReader = documentElementReader.ReadSubtree()
                             iconHistoriesElementReader.ReadStartElement("IconHistories")
 
                             While iconHistoriesElementReader.EOF = False
@@ -108,14 +108,14 @@ Namespace Files
                             If isEmptyElement Then
                                 '空の要素の場合は終了タグが存在しないので
                                 '単に ReadStartElement("IconHistories") を呼び出す場合と意味が異なる
-                                veradderElementReader.ReadStartElement("IconHistories")
+                                documentElementReader.ReadStartElement("IconHistories")
                                 Exit While
                             Else
-                                veradderElementReader.ReadEndElement()
+                                documentElementReader.ReadEndElement()
                                 Exit While
                             End If
                         Else
-                            veradderElementReader.Skip()
+                            documentElementReader.Skip()
                         End If
                     End While
 
