@@ -216,14 +216,14 @@ Public Class DataFileManager
             End If
 
             '既に同じものが登録されているかどうかを調べる
-            Dim exitsValue As Boolean = False
+            Dim existsValue As Boolean = False
 
             '既に登録されているものには登録を行わず、更に日付を更新する
             For Each item As IconHistoryItem In iconHistoryValue
                 ' A duplicate means the same file name and the same index; it is never added
                 ' twice, and its date changes only when updateIfExists is True.
                 If item.FileName = fileName AndAlso item.IconIndex = iconIndex Then
-                    exitsValue = True
+                    existsValue = True
                     If updateIfExists Then
                         item.UpdateDate = DateTime.Now
                     End If
@@ -232,7 +232,7 @@ Public Class DataFileManager
             Next
 
             '未登録の場合には追加する
-            If exitsValue = False Then
+            If existsValue = False Then
                 Dim item As New IconHistoryItem()
                 item.FileName = fileName
                 item.IconIndex = iconIndex
